@@ -1,11 +1,9 @@
 Imports tik4net
-Imports System.Net
 
 
 Public Class lblDns
     Dim msModuleName As String = "frmMicroRead"
     Public moConnection As ITikConnection = ConnectionFactory.CreateConnection(TikConnectionType.Api_v2)
-    Public sEncryptionKey As String = "ENCRYPTION_KEY_PLACEHOLDER"
     ''' <summary>
     ''' This is the countdown length in timer ticks. With the 1000 ms interval, auto mode closes
     ''' about 4 seconds after loading. Nothing resets it, so it only counts down once.
@@ -232,69 +230,9 @@ Public Class lblDns
         lblInternalIP.Text = GetIPv4Addresses()
     End Sub
 
-    Public Function GetIPv4Addresses() As String
-        Dim st As String = ""
-        Try
-            Dim iCount As Integer = 0
-            ' Get the Host Name  
-            Dim strHostName As String = Net.Dns.GetHostName()
-
-            ' Get the Local IP Address Information  
-            Dim iphe As IPHostEntry = Net.Dns.GetHostEntry(strHostName)
-
-            ' Enumerate IP Address list and display only IPv4 addresses  
-            For Each hostaddress As Net.IPAddress In iphe.AddressList
-                ' Only IPv4 addresses are kept. IPv6 entries are skipped.
-                If hostaddress.AddressFamily = Sockets.AddressFamily.InterNetwork Then
-                    If iCount = 0 Then
-                        st = hostaddress.ToString
-                    Else
-                        st = st & ", " & hostaddress.ToString
-                    End If
-                    iCount += 1
-                End If
-            Next
-        Catch ex As Exception
-            WriteToErrorLog(msModuleName, "GetIPv4Addresses", ex.Message, Erl)
-        End Try
-
-        Return st
-    End Function
-
     Private Sub ToolStripStatusLabel3_Click(sender As Object, e As EventArgs) Handles ToolStripStatusLabel3.Click
         GetInternalIP()
     End Sub
-
-    Public Function EncryptString(sStringToEncrypt As String) As String
-        Dim sReturn As String = ""
-        Try
-            Dim myCrypt As New Crypt_class(sEncryptionKey)
-            Dim sTemp As String = myCrypt.EncryptData(sStringToEncrypt)
-
-            sReturn = sTemp
-        Catch ex As Exception
-            WriteToErrorLog(msModuleName, "EncryptString", ex.Message, Erl)
-        End Try
-        Return sReturn
-    End Function
-    Public Function DecryptString(sStringToDecrypt As String) As String
-        Dim sReturn As String = ""
-        Try
-            Dim sDecrect As String = sStringToDecrypt
-            Select Case sDecrect
-                Case ""
-                    sReturn = sDecrect
-                Case Else
-                    Dim myCrypt As New Crypt_class(sEncryptionKey)
-                    sReturn = myCrypt.DecryptData(sDecrect)
-            End Select
-        Catch ex As Exception
-            WriteToErrorLog(msModuleName, "DecryptString", ex.Message, Erl)
-        End Try
-
-
-        Return sReturn
-    End Function
 
     Private Sub cmdConnect_Click(sender As Object, e As EventArgs) Handles cmdConnect.Click
         ' A manual connect does not save the readings. Only auto mode writes them to the settings

@@ -110,7 +110,7 @@ Public Class frmRALDANEX2
             ' Shown before the synchronous log-on so the status steps are visible while it runs.
             Me.Show()
             cboTimeOut.SelectedIndex = 5
-            WriteToProgramLog2("Running from: " & My.Application.Info.DirectoryPath, False, LogDestination.Program_Log)
+            WriteToProgramLog("Running from: " & My.Application.Info.DirectoryPath, False, LogDestination.Program_Log)
             miSecondsToClose = 5 * 60
             TimerClosing.Enabled = True
             WriteToProgramLog("frmRALDANEX2_Load", True, LogDestination.RALDANEX_Log)

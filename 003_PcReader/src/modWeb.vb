@@ -9,7 +9,7 @@ Module modWeb
     ''' Pumps Windows messages while pausing, so browser events and the form keep running on this
     ''' thread. Handlers can run re-entrantly during the pause.
     ''' </summary>
-    Private Sub Wait(WaitInSeconds As Integer)
+    Public Sub Wait(WaitInSeconds As Integer)
         Try
             Dim _watch As New Stopwatch()
             _watch.Start()

@@ -1,0 +1,39 @@
+''' <summary>
+''' The suite's password encryption, shared by MikroRead and RALDANEX so that both read the
+''' passwords stored in the INI file.
+''' </summary>
+Module modCrypt
+    Private msModuleName As String = "modCrypt"
+    Public sEncryptionKey As String = "ENCRYPTION_KEY_PLACEHOLDER"
+
+    Public Function EncryptString(sStringToEncrypt As String) As String
+        Dim sReturn As String = ""
+        Try
+            Dim myCrypt As New Crypt_class(sEncryptionKey)
+            Dim sTemp As String = myCrypt.EncryptData(sStringToEncrypt)
+
+            sReturn = sTemp
+        Catch ex As Exception
+            WriteToErrorLog(msModuleName, "EncryptString", ex.Message, Erl)
+        End Try
+        Return sReturn
+    End Function
+    Public Function DecryptString(sStringToDecrypt As String) As String
+        Dim sReturn As String = ""
+        Try
+            Dim sDecrect As String = sStringToDecrypt
+            Select Case sDecrect
+                Case ""
+                    sReturn = sDecrect
+                Case Else
+                    Dim myCrypt As New Crypt_class(sEncryptionKey)
+                    sReturn = myCrypt.DecryptData(sDecrect)
+            End Select
+        Catch ex As Exception
+            WriteToErrorLog(msModuleName, "DecryptString", ex.Message, Erl)
+        End Try
+
+
+        Return sReturn
+    End Function
+End Module
