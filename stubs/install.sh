@@ -23,9 +23,18 @@ if [ ! -f "$here/certs/standin.pfx" ]; then
   openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=ip.example" \
     -addext "subjectAltName=DNS:ip.example,DNS:crm.example" \
     -keyout "$here/certs/standin.key" -out "$here/certs/standin.crt" 2>/dev/null
-  openssl pkcs12 -export -passout pass: -inkey "$here/certs/standin.key" -in "$here/certs/standin.crt" \
-    -out "$here/certs/standin.pfx"
+  # Mono reads only a PKCS#12 in the older 3DES/SHA-1 form.
+  openssl pkcs12 -export -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1 -passout pass: \
+    -inkey "$here/certs/standin.key" -in "$here/certs/standin.crt" -out "$here/certs/standin.pfx"
 fi
 cp "$here/certs/standin.crt" /usr/local/share/ca-certificates/suite-standin.crt
 update-ca-certificates >/dev/null 2>&1
 cert-sync --quiet /etc/ssl/certs/ca-certificates.crt >/dev/null 2>&1 || cert-sync /etc/ssl/certs/ca-certificates.crt >/dev/null
+
+# The CRM web service stand-in (WebStandIn): a local MariaDB with PcReader's printer tables and
+# the stand-in's local-only user.
+mariadb-admin ping --silent >/dev/null 2>&1 || service mariadb start >/dev/null
+for i in $(seq 30); do mariadb-admin ping --silent >/dev/null 2>&1 && break; sleep 1; done
+mariadb < "$here/../003_PcReader/sql/schema.sql"
+mariadb -e "CREATE USER IF NOT EXISTS 'standin'@'localhost' IDENTIFIED BY 'standin';
+  GRANT ALL ON lexmarkbackups.* TO 'standin'@'localhost';"
