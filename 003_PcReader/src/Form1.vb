@@ -1,5 +1,6 @@
 Public Class Form1
     Public Sub New()
+        InitializeComponent()
 
         ' Create a simple ToolStrip control with a label, textbox, and button
         ' that participate in a spring layout. 
@@ -64,6 +65,7 @@ Public Class ToolStripSpringTextBox
         Next
 
         If springBoxCount > 1 Then
+            width \= springBoxCount
         End If
 
         ' If the available width is less than the default width, use the
