@@ -106,6 +106,9 @@ Public Class frmRALDANEX2
 
     Private Sub frmRALDANEX2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Try
+            ' Mono counts the form visible during Load and puts it on screen only after Load returns;
+            ' hidden here, the toggle below opens the info panel and Show puts the form on screen.
+            Me.Visible = False
             Me.cmdViewInfo_Click(Nothing, Nothing)
             ' Shown before the synchronous log-on so the status steps are visible while it runs.
             Me.Show()
