@@ -83,7 +83,7 @@ Public Class RALDANEXTests
         Using oProgram As Process = Process.Start(oStart)
             Dim dGiveUp As DateTime = Now.AddSeconds(150)
             Do Until oProgram.WaitForExit(500) OrElse Now > dGiveUp
-                If sEndOn IsNot Nothing AndAlso IO.File.ReadAllText(sLog).Substring(iLogStart).Contains(sEndOn) Then Exit Do
+                If sEndOn IsNot Nothing AndAlso IO.File.Exists(sLog) AndAlso IO.File.ReadAllText(sLog).Substring(iLogStart).Contains(sEndOn) Then Exit Do
             Loop
             If oProgram.HasExited Then Return True
             oProgram.Kill()
