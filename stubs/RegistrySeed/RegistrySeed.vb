@@ -14,21 +14,36 @@ Module RegistrySeed
 
     ''' <summary>
     ''' One CentralProcessor subkey per "processor" block, with the name, identifier and MHz Windows shows.
+    ''' An Arm block has no name, vendor or MHz: both strings take the form Windows on Arm shows, from the
+    ''' CPU architecture, part, variant and revision, and the MHz comes from cpufreq where it exists, else 0.
     ''' </summary>
     Private Sub SeedProcessors()
         Const sKey As String = "HARDWARE\DESCRIPTION\System\CentralProcessor"
         Registry.LocalMachine.DeleteSubKeyTree(sKey, False)
         Dim sBlocks As String() = File.ReadAllText("/proc/cpuinfo").Split({vbLf & vbLf}, StringSplitOptions.RemoveEmptyEntries)
-        For i As Integer = 0 To sBlocks.Length - 1
-            Dim facts As Dictionary(Of String, String) = sBlocks(i).Split(CChar(vbLf)).Where(Function(s) s.Contains(":")).
-                ToDictionary(Function(s) s.Substring(0, s.IndexOf(":")).Trim, Function(s) s.Substring(s.IndexOf(":") + 1).Trim)
+        Dim myProcessors As List(Of Dictionary(Of String, String)) = sBlocks.Select(Function(sBlock) sBlock.Split(CChar(vbLf)).Where(Function(s) s.Contains(":")).
+                ToDictionary(Function(s) s.Substring(0, s.IndexOf(":")).Trim, Function(s) s.Substring(s.IndexOf(":") + 1).Trim)).
+                Where(Function(d) d.ContainsKey("processor")).ToList
+        For i As Integer = 0 To myProcessors.Count - 1
+            Dim facts As Dictionary(Of String, String) = myProcessors(i)
             Using myCpu As RegistryKey = Registry.LocalMachine.CreateSubKey(sKey & "\" & i)
-                myCpu.SetValue("ProcessorNameString", facts("model name"))
-                myCpu.SetValue("Identifier", If(facts("vendor_id") = "GenuineIntel", "Intel64", "AMD64") &
-                               " Family " & facts("cpu family") & " Model " & facts("model") & " Stepping " & facts("stepping"))
-                ' Windows names it "~MHz" and ignores case; Mono's value names keep case, so the seed
-                ' spells it as PcReader reads it.
-                myCpu.SetValue("~mhz", CInt(Val(facts("cpu MHz"))), RegistryValueKind.DWord)
+                If facts.ContainsKey("vendor_id") Then
+                    myCpu.SetValue("ProcessorNameString", facts("model name"))
+                    myCpu.SetValue("Identifier", If(facts("vendor_id") = "GenuineIntel", "Intel64", "AMD64") &
+                                   " Family " & facts("cpu family") & " Model " & facts("model") & " Stepping " & facts("stepping"))
+                    ' Windows names it "~MHz" and ignores case; Mono's value names keep case, so the seed
+                    ' spells it as PcReader reads it.
+                    myCpu.SetValue("~mhz", CInt(Val(facts("cpu MHz"))), RegistryValueKind.DWord)
+                Else
+                    ' e.g. "ARMv8 (64-bit) Family 8 Model D0C Revision 301": part 0xd0c, variant 0x3, revision 1.
+                    Dim sIdentifier As String = "ARMv" & facts("CPU architecture") & " (" & If(Environment.Is64BitOperatingSystem, "64", "32") &
+                        "-bit) Family " & facts("CPU architecture") & " Model " & Hex(Convert.ToInt32(facts("CPU part"), 16)) &
+                        " Revision " & Hex(Convert.ToInt32(facts("CPU variant"), 16) << 8 Or CInt(facts("CPU revision")))
+                    myCpu.SetValue("ProcessorNameString", sIdentifier)
+                    myCpu.SetValue("Identifier", sIdentifier)
+                    Dim sMaxFreq As String = "/sys/devices/system/cpu/cpu" & facts("processor") & "/cpufreq/cpuinfo_max_freq"
+                    myCpu.SetValue("~mhz", If(File.Exists(sMaxFreq), CInt(Val(File.ReadAllText(sMaxFreq)) / 1000), 0), RegistryValueKind.DWord)
+                End If
             End Using
         Next
     End Sub

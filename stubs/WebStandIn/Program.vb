@@ -24,7 +24,7 @@ Public Module Program
             Dim candidate As String = Path.Combine(folder, "stubs", "certs", "standin.pfx")
             If File.Exists(candidate) Then Return candidate
             If File.Exists(Path.Combine(folder, "certs", "standin.pfx")) Then Return Path.Combine(folder, "certs", "standin.pfx")
-            folder = Path.GetDirectoryName(folder.TrimEnd(Path.DirectorySeparatorChar))
+            folder = If(folder = Path.GetPathRoot(folder), Nothing, Path.GetDirectoryName(folder.TrimEnd(Path.DirectorySeparatorChar)))
         Loop
         Throw New FileNotFoundException("stubs/certs/standin.pfx not found: run stubs/install.sh")
     End Function
