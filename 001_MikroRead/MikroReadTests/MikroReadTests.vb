@@ -89,6 +89,22 @@ Public Class MikroReadTests
     End Sub
 
     <Fact>
+    Public Sub MikrotikToDataTable_FillsEachModulesColumnsFromTheRoutersFields()
+        Dim sResult As String = ""
+        Assert.True(modMikrotik.ConnectToRouter(modMikrotik.moConnection, "127.0.0.1", User, Password, sResult))
+        Dim sFirstRow = Function(oModule As Mikrotik_Module_enum, sColumns As String()) As String()
+                            Dim dt As New Data.DataTable
+                            Assert.True(MikrotikToDataTable(modMikrotik.moConnection, dt, oModule), oModule.ToString)
+                            Return sColumns.Select(Function(s) dt.Rows(0)(s).ToString).ToArray
+                        End Function
+        Assert.Equal({"telnet", "23"}, sFirstRow(Mikrotik_Module_enum.IpService, {"name", "port"}))
+        Assert.Equal({"admin"}, sFirstRow(Mikrotik_Module_enum.users, {"name"}))
+        Assert.Equal({"Auto_Upgrade_Firmware_Script"}, sFirstRow(Mikrotik_Module_enum.Scripts, {"name"}))
+        Assert.Equal({"192.0.2.1", "pool1", "yes"}, sFirstRow(Mikrotik_Module_enum.PPP_Profile, {"local-address", "remote-address", "change-tcp-mss"}))
+        Assert.Equal({"ether1", "192.0.2.254"}, sFirstRow(Mikrotik_Module_enum.dhcp_client, {"interface", "gateway"}))
+    End Sub
+
+    <Fact>
     Public Sub M2_Auto_SavesTheReadingsToTheIniAndCloses()
         Dim sIni As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Settings.ini")
         IO.File.Delete(sIni)

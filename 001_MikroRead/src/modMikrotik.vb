@@ -104,7 +104,8 @@ Module modMikrotik
                     MyScript &= ":delay 10s;" & vbCrLf
                     MyScript &= vbCrLf
                     MyScript &= "# Delete files starting with Mikrotik_Backup- " & vbCrLf
-                    MyScript &= "/file remove $MyBackupFileName" & vbCrLf
+                    MyScript &= "/file remove ""$MyBackupFileName.backup""" & vbCrLf
+                    MyScript &= "/file remove ""$MyBackupFileName.rsc""" & vbCrLf
                     MyScript &= vbCrLf
                     MyScript &= ":log info message=""Backup Procedure Finished."";" & vbCrLf
 
@@ -370,6 +371,8 @@ Module modMikrotik
                     sReturn = "/interface/" & IIf(DoPrint, "print", "set")
                 Case Mikrotik_Module_enum.users
                     sReturn = "/user/" & IIf(DoPrint, "print", "set")
+                Case Mikrotik_Module_enum.dhcp_client
+                    sReturn = "/ip/dhcp-client/" & IIf(DoPrint, "print", "set")
             End Select
         Catch ex As Exception
             WriteToErrorLog(msModuleName, "WhatToReadPrint", ex.Message, Erl)
@@ -432,6 +435,8 @@ Module modMikrotik
                     sReturn = "/interface/"
                 Case Mikrotik_Module_enum.users
                     sReturn = "/user/"
+                Case Mikrotik_Module_enum.dhcp_client
+                    sReturn = "/ip/dhcp-client/"
             End Select
         Catch ex As Exception
             WriteToErrorLog(msModuleName, "WhatToReadPrint", ex.Message, Erl)
@@ -666,7 +671,7 @@ Module modMikrotik
                     MyDataTable.Columns.Add(".id")
                     MyDataTable.Columns.Add("name")
                     MyDataTable.Columns.Add("user")
-                    MyDataTable.Columns.Add("Comment")
+                    MyDataTable.Columns.Add("comment")
                     MyDataTable.Columns.Add("connect-to")
                     MyDataTable.Columns.Add("password")
                     MyDataTable.Columns.Add("profile")
@@ -675,7 +680,7 @@ Module modMikrotik
                     MyDataTable.Columns.Add(".id")
                     MyDataTable.Columns.Add("name")
                     MyDataTable.Columns.Add("user")
-                    MyDataTable.Columns.Add("Comment")
+                    MyDataTable.Columns.Add("comment")
                     MyDataTable.Columns.Add("connect-to")
                     MyDataTable.Columns.Add("password")
                     MyDataTable.Columns.Add("profile")
@@ -685,7 +690,7 @@ Module modMikrotik
                     MyDataTable.Columns.Add("name")
                     MyDataTable.Columns.Add("user")
                     MyDataTable.Columns.Add("client-address")
-                    MyDataTable.Columns.Add("Comment")
+                    MyDataTable.Columns.Add("comment")
 
                 Case Mikrotik_Module_enum.Interface_L2tp_Server_Server
                     MyDataTable.Columns.Add("enabled")
@@ -714,18 +719,18 @@ Module modMikrotik
                 Case Mikrotik_Module_enum.PPP_Profile
                     MyDataTable.Columns.Add(".id")
                     MyDataTable.Columns.Add("name")
-                    MyDataTable.Columns.Add("local_address")
-                    MyDataTable.Columns.Add("remote_address")
-                    MyDataTable.Columns.Add("bridge_learning")
-                    MyDataTable.Columns.Add("use_mpls")
-                    MyDataTable.Columns.Add("use_compression")
-                    MyDataTable.Columns.Add("use_encryption")
-                    MyDataTable.Columns.Add("only_one")
-                    MyDataTable.Columns.Add("hange_tcp_mss")
-                    MyDataTable.Columns.Add("use_upnp")
-                    MyDataTable.Columns.Add("address_list")
-                    MyDataTable.Columns.Add("on_up")
-                    MyDataTable.Columns.Add("on_down")
+                    MyDataTable.Columns.Add("local-address")
+                    MyDataTable.Columns.Add("remote-address")
+                    MyDataTable.Columns.Add("bridge-learning")
+                    MyDataTable.Columns.Add("use-mpls")
+                    MyDataTable.Columns.Add("use-compression")
+                    MyDataTable.Columns.Add("use-encryption")
+                    MyDataTable.Columns.Add("only-one")
+                    MyDataTable.Columns.Add("change-tcp-mss")
+                    MyDataTable.Columns.Add("use-upnp")
+                    MyDataTable.Columns.Add("address-list")
+                    MyDataTable.Columns.Add("on-up")
+                    MyDataTable.Columns.Add("on-down")
 
                 Case Mikrotik_Module_enum.System_Clock
                     MyDataTable.Columns.Add("time")
@@ -798,14 +803,14 @@ Module modMikrotik
                 Case Mikrotik_Module_enum.users
                     MyDataTable.Columns.Add(".id")
                     MyDataTable.Columns.Add("group")
-                    MyDataTable.Columns.Add("Name")
+                    MyDataTable.Columns.Add("name")
                     MyDataTable.Columns.Add("address")
                     MyDataTable.Columns.Add("last-logged-in")
 
                 Case Mikrotik_Module_enum.dhcp_client
                     MyDataTable.Columns.Add(".id")
                     MyDataTable.Columns.Add("disabled")
-                    MyDataTable.Columns.Add("Name")
+                    MyDataTable.Columns.Add("name")
                     MyDataTable.Columns.Add("interface")
                     MyDataTable.Columns.Add("address")
                     MyDataTable.Columns.Add("gateway")
@@ -816,16 +821,16 @@ Module modMikrotik
                 Case Mikrotik_Module_enum.IpService
                     MyDataTable.Columns.Add(".id")
                     MyDataTable.Columns.Add("disabled")
-                    MyDataTable.Columns.Add("Name")
-                    MyDataTable.Columns.Add("Port")
-                    MyDataTable.Columns.Add("Address")
-                    MyDataTable.Columns.Add("Certificate")
+                    MyDataTable.Columns.Add("name")
+                    MyDataTable.Columns.Add("port")
+                    MyDataTable.Columns.Add("address")
+                    MyDataTable.Columns.Add("certificate")
                     MyDataTable.Columns.Add("tls-version")
 
                 Case Mikrotik_Module_enum.Scripts
                     MyDataTable.Columns.Add(".id")
                     MyDataTable.Columns.Add("disabled")
-                    MyDataTable.Columns.Add("Name")
+                    MyDataTable.Columns.Add("name")
                     MyDataTable.Columns.Add("owner")
                     MyDataTable.Columns.Add("policy")
                     MyDataTable.Columns.Add("dont-require-permissions")
