@@ -127,3 +127,28 @@ Public Class RALDANEXTests
         Assert.Equal("earlier, Ok", ReadIni(msIni, "RALDANEX", "raldaNexLastRead", ""))
     End Sub
 End Class
+
+''' <summary>
+''' modREST's conversions: a table to the web service's text, and a JSON answer read from the address
+''' given into a table.
+''' </summary>
+Public Class RestTests
+    <Fact>
+    Public Sub DataTableToText_KeepsEveryColumn_RESTGetToDataTable_ReadsTheGivenAddress()
+        Dim dt As New Data.DataTable
+        dt.Columns.Add("ID")
+        dt.Columns.Add("Name")
+        dt.Rows.Add("1", "Fans")
+        dt.Rows.Add("2", "Drives")
+        Assert.Equal("1^%^%Fans^^%^2^%^%Drives", DataTableToText(dt))
+
+        Dim sJson As String = IO.Path.GetTempFileName
+        Try
+            IO.File.WriteAllText(sJson, "[{""id"":""1"",""name"":""Smith, John [Oslo]""},{""id"":""2"",""name"":""Doe""}]")
+            Dim dtRead As Data.DataTable = RESTGetToDataTable(New Uri(sJson).AbsoluteUri)
+            Assert.Equal({"1", "Smith, John [Oslo]", "2", "Doe"}, dtRead.Rows.Cast(Of Data.DataRow).SelectMany(Function(r) r.ItemArray).Select(Function(o) o.ToString).ToArray)
+        Finally
+            IO.File.Delete(sJson)
+        End Try
+    End Sub
+End Class

@@ -79,9 +79,9 @@ Public Class frmRALDANEX2
     End Sub
 
     ''' <summary>
-    ''' This runs on Click only, so setting SelectedIndex from code does not change miTimeOut.
+    ''' This runs on every change of the selection, from the list or from code.
     ''' </summary>
-    Private Sub cboTimeOut_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboTimeOut.Click
+    Private Sub cboTimeOut_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboTimeOut.SelectedIndexChanged
         ' Indexes follow the combo items, 5 to 300 seconds. No selection (-1) falls to 30.
         Select Case cboTimeOut.SelectedIndex
             Case 0 : miTimeOut = 5
@@ -112,7 +112,7 @@ Public Class frmRALDANEX2
             Me.cmdViewInfo_Click(Nothing, Nothing)
             ' Shown before the synchronous log-on so the status steps are visible while it runs.
             Me.Show()
-            cboTimeOut.SelectedIndex = 5
+            cboTimeOut.SelectedIndex = 3
             WriteToProgramLog("Running from: " & My.Application.Info.DirectoryPath, False, LogDestination.Program_Log)
             miSecondsToClose = 5 * 60
             TimerClosing.Enabled = True

@@ -1,7 +1,13 @@
+Imports System.Text.RegularExpressions
+
 Module modREST
     Private msModuleName As String = "modREST"
     Public gsWebServicePath As String = "https://crm.example/monitorme/rest/"
     Private iCheck As Integer = 10
+    ' A JSON record, and one "name":value pair in it: commas and brackets inside quoted text stay
+    ' in their value.
+    Private Const JsonRecordPattern As String = "\{(?:""(?:[^""\\]|\\.)*""|[^{}""])*\}"
+    Private Const JsonPairPattern As String = """(?:[^""\\]|\\.)*""\s*:\s*(?:""(?:[^""\\]|\\.)*""|[^,}]*)"
 
     Private Function ModuleFileName(MyModule As RestModule_enum) As String
         Dim sRet As String = ""
@@ -25,7 +31,7 @@ Module modREST
                 Dim sText As String = ""
                 For i As Integer = 0 To dt.Rows.Count - 1
                     sText = sText
-                    For j As Integer = 1 To dt.Columns.Count - 1
+                    For j As Integer = 0 To dt.Columns.Count - 1
                         sText += dt.Rows(i).Item(j).ToString & "^%^%"
                     Next
                     sText = sText.Substring(0, Len(sText) - 4)
@@ -93,6 +99,7 @@ Module modREST
                 Else
                     iCheck -= 1
                     If iCheck <= 0 Then
+                        iCheck = 5
                         Exit Try
                     Else
                         bRet = RESTCheck(WebSeriveURL)
@@ -103,6 +110,7 @@ Module modREST
         Catch ex As Exception
             iCheck -= 1
             If iCheck <= 0 Then
+                iCheck = 5
                 Exit Try
             End If
             bRet = RESTCheck(WebSeriveURL)
@@ -251,7 +259,7 @@ Module modREST
                 Case Method_enum.HEAD_e
                     sRet = "HEAD"
                 Case Method_enum.OPTION_e
-                    sRet = "OPTION"
+                    sRet = "OPTIONS"
                 Case Method_enum.PATCH_e
                     sRet = "PATCH"
                 Case Method_enum.POST_en
@@ -301,7 +309,7 @@ Module modREST
         Dim dtRet As New DataTable
 
         Try
-            sURL = "http://crm.example/rest/info.php?uid=1"
+            If sURL = "" Then sURL = "http://crm.example/rest/info.php?uid=1"
             Dim url As String = sURL
 
             Using webClient As New Net.WebClient
@@ -321,13 +329,13 @@ Module modREST
     Private Function ConvertJSONToDataTable(jsonString As String) As DataTable
         Dim dtResult As New DataTable()
 
-        ' Split JSON string into parts
-        Dim parts() As String = jsonString.Replace("[", "").Replace("]", "").Split("}"c)
+        ' Split JSON string into its records
+        Dim parts() As String = Regex.Matches(jsonString, JsonRecordPattern).Cast(Of Match).Select(Function(m) m.Value).ToArray
         Dim columnNames As New List(Of String)
 
         ' Extract column names
         For Each part As String In parts
-            Dim keyValues() As String = part.Replace("{", "").Replace("}", "").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim keyValues() As String = Regex.Matches(part, JsonPairPattern).Cast(Of Match).Select(Function(m) m.Value).ToArray
 
             For Each keyValue As String In keyValues
                 Try
@@ -352,7 +360,7 @@ Module modREST
 
         ' Parse data rows
         For Each part As String In parts
-            Dim keyValues() As String = part.Replace("{", "").Replace("}", "").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim keyValues() As String = Regex.Matches(part, JsonPairPattern).Cast(Of Match).Select(Function(m) m.Value).ToArray
             Dim dr As DataRow = dtResult.NewRow()
 
             For Each keyValue As String In keyValues
