@@ -1,5 +1,6 @@
 ' modGetPrinters as a caller uses it: printer and supply rows kept in the CRM database through
-' modREST and the CRM web service stand-in, checked in MariaDB directly.
+' modREST and the CRM web service stand-in, checked in MariaDB directly; and modREST's own requests
+' and conversions.
 Public Class PrinterRecordsTests
     Implements IClassFixture(Of StandInFixture)
 
@@ -105,5 +106,44 @@ Public Class PrinterRecordsTests
         Assert.Equal(2, supplies.Count)
         Assert.Equal("80", supplies(0)(1).ToString())
         Assert.Equal("20", supplies(1)(1).ToString())
+    End Sub
+
+    <Fact>
+    Public Sub RESTUpdateFromStatement_RunsItAsWritten_UploadMyFile_HandsBackTheAnswer()
+        Dim printer = NewPrinter()
+        Assert.True(modGetPrinters.LoadMyPrinter(printer))
+        Assert.Equal("1", modREST.RESTUpdateFromStatement("UPDATE lexmarkbackups.tblprinters SET Model = 'Lexmark MS621' WHERE ID = " & printer.ID))
+        Assert.Equal("Lexmark MS621", PrinterRows(printer.SerialNumber)(0)(3).ToString())
+
+        Dim response As String = ""
+        Dim upload As String = IO.Path.GetTempFileName()
+        Try
+            modREST.UploadMyFile(upload, modREST.gsWebServicePath & "check.php", response)
+        Finally
+            IO.File.Delete(upload)
+        End Try
+        Assert.Equal("2", response)
+    End Sub
+
+    <Fact>
+    Public Sub DataTableToText_KeepsEveryColumn_RESTGetToDataTable_ReadsTheGivenAddress()
+        Dim table As New Data.DataTable
+        table.Columns.Add("ID")
+        table.Columns.Add("Model")
+        table.Rows.Add("1", "Lexmark MS610")
+        table.Rows.Add("2", "Lexmark CX725")
+        Assert.Equal("1^%^%Lexmark MS610^^%^2^%^%Lexmark CX725", modREST.DataTableToText(table))
+
+        Dim json As String = IO.Path.GetTempFileName()
+        Try
+            ' A failed request leaves the protocol of the later ones to the system.
+            Assert.Equal(0, modREST.RESTGetToDataTable(New Uri(json & ".missing").AbsoluteUri).Rows.Count)
+            IO.File.WriteAllText(json, "[{""id"":""1"",""site"":""Front Office, 2nd [East]""},{""id"":""2"",""site"":""Store""}]")
+            Dim read As Data.DataTable = modREST.RESTGetToDataTable(New Uri(json).AbsoluteUri)
+            Assert.Equal(Net.SecurityProtocolType.SystemDefault, Net.ServicePointManager.SecurityProtocol)
+            Assert.Equal({"1", "Front Office, 2nd [East]", "2", "Store"}, read.Rows.Cast(Of Data.DataRow).SelectMany(Function(r) r.ItemArray).Select(Function(o) o.ToString()).ToArray())
+        Finally
+            IO.File.Delete(json)
+        End Try
     End Sub
 End Class

@@ -3,6 +3,7 @@ Imports System.Net
 Imports System.Text
 Imports System.Net.Security
 Imports System.Security.Cryptography.X509Certificates
+Imports System.Text.RegularExpressions
 
 
 Module modREST
@@ -11,6 +12,10 @@ Module modREST
     Public gbWebService As Boolean = True
     Public gsWebServicePath As String = "https://crm.example/sugarcrm/rest/"
     Public goSecurityProtocolType As SecurityProtocolType = SecurityProtocolType.SystemDefault
+    ' A JSON record, and one "name":value pair in it: commas and brackets inside quoted text stay
+    ' in their value.
+    Private Const JsonRecordPattern As String = "\{(?:""(?:[^""\\]|\\.)*""|[^{}""])*\}"
+    Private Const JsonPairPattern As String = """(?:[^""\\]|\\.)*""\s*:\s*(?:""(?:[^""\\]|\\.)*""|[^,}]*)"
     Public Enum Method_enum
         GET_en
         POST_en
@@ -43,7 +48,7 @@ Module modREST
                 Dim sLine As String = ""
                 For i = 0 To dt.Rows.Count - 1
                     sLine = sLine
-                    For cnt = 1 To dt.Columns.Count - 1
+                    For cnt = 0 To dt.Columns.Count - 1
                         sLine = sLine & dt.Rows(i).Item(cnt).ToString & "^%^%"
                     Next
                     sLine = sLine.Substring(0, Len(sLine) - 4)
@@ -77,7 +82,6 @@ Module modREST
             End Using
 
         Catch ex As Exception
-            goSecurityProtocolType = SecurityProtocolType.Tls
             WriteToErrorLog(msModuleName, "RESTBigGet", ex.Message, Erl)
         End Try
         Return dtReturn
@@ -125,7 +129,6 @@ Module modREST
                 Exit Function
             End If
 
-            goSecurityProtocolType = SecurityProtocolType.Tls
             bReturn = RESTCheck()
             WriteToLog(msModuleName, "RESTCheck", ex.Message, 0)
         End Try
@@ -164,7 +167,6 @@ Module modREST
             End Using
 
         Catch ex As Exception
-            goSecurityProtocolType = SecurityProtocolType.Tls
             WriteToLog(msModuleName, "RESTPost", ex.Message, 0)
         End Try
         Return sReturn
@@ -200,7 +202,6 @@ Module modREST
             End Using
 
         Catch ex As Exception
-            goSecurityProtocolType = SecurityProtocolType.Tls
             WriteToLog(msModuleName, "RESTPost", ex.Message, 0)
         End Try
         Return sReturn
@@ -216,18 +217,17 @@ Module modREST
                 ServicePointManager.ServerCertificateValidationCallback =
                     AddressOf ValidateRemoteCertificate
                 Dim postData As New Specialized.NameValueCollection
-                postData.Add("sSelect", UpdateStatement.Replace("'", "''").Replace("\", "\\"))
+                postData.Add("sSelect", UpdateStatement)
                 Dim responseBytes = client.UploadValues(url, "POST", postData)
                 sReturn = Encoding.UTF8.GetString(responseBytes)
             End Using
 
         Catch ex As Exception
-            goSecurityProtocolType = SecurityProtocolType.Tls
             WriteToLog(msModuleName, "RESTPost", ex.Message, 0)
         End Try
         Return sReturn
     End Function
-    Public Function UploadMyFile(ByVal MyFile As String, ByVal sHttpURL As String, Optional sResponse As String = "") As Boolean
+    Public Function UploadMyFile(ByVal MyFile As String, ByVal sHttpURL As String, Optional ByRef sResponse As String = "") As Boolean
         Dim bReturn As Boolean = False
         Try
             Using Client As New WebClient
@@ -239,7 +239,6 @@ Module modREST
                 bReturn = sResponse.ToUpper.Contains("SUCCESS")
             End Using
         Catch ex As Exception
-            goSecurityProtocolType = SecurityProtocolType.Tls
             WriteToErrorLog(msModuleName, "UploadMyFile", ex.Message, Erl)
         End Try
         Return bReturn
@@ -285,7 +284,7 @@ Module modREST
                 Case Method_enum.HEAD_e
                     sReturn = "HEAD"
                 Case Method_enum.OPTION_e
-                    sReturn = "OPTION"
+                    sReturn = "OPTIONS"
                 Case Method_enum.PATCH_e
                     sReturn = "PATCH"
                 Case Method_enum.POST_en
@@ -329,7 +328,7 @@ Module modREST
     Public Function RESTGetToDataTable(sURL As String) As DataTable
         Dim dtReturn As New DataTable
         Try
-            sURL = "http://crm.example/rest/info.php?uid=1"
+            If sURL = "" Then sURL = "http://crm.example/rest/info.php?uid=1"
             Dim url As String = sURL
 
             Using client As New WebClient
@@ -343,7 +342,6 @@ Module modREST
                 dtReturn = ConvertJSONToDataTable(sJsonString)
             End Using
         Catch ex As Exception
-            goSecurityProtocolType = SecurityProtocolType.Tls
             WriteToLog(msModuleName, "RESTGetToDataTable", ex.Message, 0)
         End Try
         Return dtReturn
@@ -351,11 +349,11 @@ Module modREST
     Private Function ConvertJSONToDataTable(jsonString As String) As DataTable
         Dim dataTable As New DataTable()
 
-        Dim records As String() = jsonString.Replace("[", "").Replace("]", "").Split("}"c)
+        Dim records As String() = Regex.Matches(jsonString, JsonRecordPattern).Cast(Of Match).Select(Function(m) m.Value).ToArray
         Dim columnNames As New List(Of String)()
 
         For Each record As String In records
-            Dim attributes As String() = record.Replace("{", "").Replace("}", "").Split({","c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim attributes As String() = Regex.Matches(record, JsonPairPattern).Cast(Of Match).Select(Function(m) m.Value).ToArray
             For Each attribute As String In attributes
                 Try
                     Dim separatorIndex As Integer = attribute.IndexOf(":")
@@ -375,7 +373,7 @@ Module modREST
         Next
 
         For Each record As String In records
-            Dim attributes As String() = record.Replace("{", "").Replace("}", "").Split({","c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim attributes As String() = Regex.Matches(record, JsonPairPattern).Cast(Of Match).Select(Function(m) m.Value).ToArray
             Dim dataRow As DataRow = dataTable.NewRow()
             For Each attribute As String In attributes
                 Try
