@@ -11,19 +11,21 @@ Friend Module PcReaderRun
     Friend ReadOnly IniFile As String = Path.Combine(Folder, "Settings.ini")
 
     ''' <summary>
-    ''' Runs a program of this folder or of stubs/ under Mono with MONO_IOMAP=all, as start.sh does.
+    ''' Runs a program of this folder or of stubs/ under Mono with MONO_IOMAP=all, as start.sh does,
+    ''' from the program's folder unless another working folder is given.
     ''' </summary>
-    Friend Function StartMono(sExe As String, sArguments As String) As Process
+    Friend Function StartMono(sExe As String, sArguments As String, Optional sWorkingFolder As String = Nothing) As Process
         Dim p As New ProcessStartInfo("mono", """" & sExe & """ " & sArguments)
         p.UseShellExecute = False
-        p.WorkingDirectory = Path.GetDirectoryName(sExe)
+        p.WorkingDirectory = If(sWorkingFolder, Path.GetDirectoryName(sExe))
         p.EnvironmentVariables("MONO_IOMAP") = "all"
         Return Process.Start(p)
     End Function
 
     ''' <summary>
     ''' PcReader.exe with the argument, after the INI lines given as "section", "key=value" pairs;
-    ''' the INI and XML files of earlier runs are removed first.
+    ''' the INI and XML files of earlier runs are removed first. It runs from the temporary folder, as
+    ''' a scheduler starts it elsewhere than in its own folder.
     ''' </summary>
     Friend Sub RunPcReader(sArgument As String, ParamArray sIni() As String)
         For Each sFile As String In {"Settings.ini", "Printers.xml", "HardDrives.xml", "Processes.xml", "Services.xml"}
@@ -33,7 +35,7 @@ Friend Module PcReaderRun
             Dim iEquals As Integer = sIni(i + 1).IndexOf("=")
             modIni.WriteIni(IniFile, sIni(i), sIni(i + 1).Substring(0, iEquals), sIni(i + 1).Substring(iEquals + 1))
         Next
-        Using p As Process = StartMono(Path.Combine(Folder, "PcReader.exe"), sArgument)
+        Using p As Process = StartMono(Path.Combine(Folder, "PcReader.exe"), sArgument, Path.GetTempPath)
             Assert.True(p.WaitForExit(120000), "PcReader " & sArgument & " did not close")
         End Using
     End Sub

@@ -42,6 +42,14 @@ Public Class RuleTests
             Assert.Equal(Color.LightPink, myForm.lstHardDrives.Items(0).BackColor)
             Assert.Equal(SystemColors.Window, myForm.lstHardDrives.Items(1).BackColor)
             Assert.Equal("Drives Stats (1)", myForm.TabControl1.TabPages(1).Text)
+
+            ' Each click of the read button reads again, with the drives the INI holds then.
+            modIni.WriteIni(gsIniFileName, "HardDrives", "rbHardDrivesFindAuto", "False")
+            For Each sDrives As String In {"/,1000", "/,1000;/,1000"}
+                modIni.WriteIni(gsIniFileName, "HardDrives", "txtHardDrivesDrives", sDrives)
+                CallPrivate(myForm, "cmdReadHardDrives_Click", Nothing, EventArgs.Empty)
+            Next
+            Assert.Equal(2, myForm.lstHardDrives.Items.Count)
         End Using
     End Sub
 

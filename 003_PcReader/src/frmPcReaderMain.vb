@@ -181,7 +181,7 @@ Public Class frmPcReaderMain
 430:
 440:        GetPrintersLocal()
 
-450:        ListViewToXML(lstPrinters, "Printers.xml", "Table1")
+450:        ListViewToXML(lstPrinters, My.Application.Info.DirectoryPath & "\Printers.xml", "Table1")
 
             ' Replaces the index set in Load with the saved choice. A saved value other than 0 or
             ' 1 throws and skips the external IP step.
@@ -227,9 +227,10 @@ Public Class frmPcReaderMain
 
             Using myWebClient As New Net.WebClient
                 ' These three are process-wide settings, so they stay in force for every later web
-                ' request the program makes, not only this download.
+                ' request the program makes, not only this download; the protocol is left to the
+                ' system.
                 ServicePointManager.Expect100Continue = True
-                ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls
+                ServicePointManager.SecurityProtocol = SecurityProtocolType.SystemDefault
                 ServicePointManager.ServerCertificateValidationCallback = AddressOf ValidateRemoteCertificate
                 Dim tByte As Byte() = myWebClient.DownloadData(msExternalIpSiteUrl)
 
@@ -366,6 +367,7 @@ Public Class frmPcReaderMain
             txtHardDrivesMinimum.Text = ReadIni(gsIniFileName, "HardDrives", "txtHardDrivesMinimum", 1000)
             txtHardDrivesDrives.Text = ReadIni(gsIniFileName, "HardDrives", "txtHardDrivesDrives", "")
 
+            iReadHDTimes = 0
             GetDrivesStats()
 
             ListViewToXML(lstHardDrives, My.Application.Info.DirectoryPath & "\HardDrives.xml", "Table1")
@@ -381,9 +383,8 @@ Public Class frmPcReaderMain
     Private Sub GetDrivesStats()
         Try
             iReadHDTimes += 1
-            ' The counter is never reset here, so only the first two calls in the form's life do
-            ' any work. This stops the self-call below from recursing without end, and any later
-            ' call, including a second button click, returns at once.
+            ' The read button sets the counter back to 0, so each read makes at most one retry
+            ' below and the self-call cannot recurse without end.
             If iReadHDTimes > 2 Then Exit Sub
 
             lstHardDrives.Items.Clear()
