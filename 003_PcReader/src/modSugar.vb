@@ -516,7 +516,7 @@ Module modSugar
 70:         MyDownloader.DownloadFile(gsNewVersionToDownload, sDestinationFile)
 80:         Wait(1)
 90:         Dim myInfo As New System.IO.FileInfo(sDestinationFile)
-100:        If myInfo.Exists Then
+100:        If myInfo.Exists AndAlso FileHasTrustedSignature(myInfo.FullName) Then
 110:            System.Diagnostics.Process.Start(myInfo.FullName)
 120:            End
             End If
@@ -525,6 +525,54 @@ Module modSugar
         Finally
         End Try
     End Sub
+
+    ' Windows' Authenticode check (wintrust.dll): WinVerifyTrust with WINTRUST_ACTION_GENERIC_VERIFY_V2,
+    ' no user interface, the file given by its path.
+    <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential, CharSet:=Runtime.InteropServices.CharSet.Unicode)>
+    Private Structure WINTRUST_FILE_INFO
+        Dim cbStruct As Integer
+        Dim pcwszFilePath As String
+        Dim hFile As IntPtr
+        Dim pgKnownSubject As IntPtr
+    End Structure
+
+    <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential)>
+    Private Structure WINTRUST_DATA
+        Dim cbStruct As Integer
+        Dim pPolicyCallbackData As IntPtr
+        Dim pSIPClientData As IntPtr
+        Dim dwUIChoice As Integer
+        Dim fdwRevocationChecks As Integer
+        Dim dwUnionChoice As Integer
+        Dim pFile As IntPtr
+        Dim dwStateAction As Integer
+        Dim hWVTStateData As IntPtr
+        Dim pwszURLReference As IntPtr
+        Dim dwProvFlags As Integer
+        Dim dwUIContext As Integer
+    End Structure
+
+    Private Declare Unicode Function WinVerifyTrust Lib "wintrust.dll" (hwnd As IntPtr, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStruct)> pgActionID As Guid, ByRef pWVTData As WINTRUST_DATA) As Integer
+
+    ''' <summary>
+    ''' True only when Windows finds the file signed, unaltered since, by a publisher it trusts.
+    ''' Where wintrust.dll is missing the call throws, and the file is not run.
+    ''' </summary>
+    Private Function FileHasTrustedSignature(sFile As String) As Boolean
+        Dim myFile As New WINTRUST_FILE_INFO With {.pcwszFilePath = sFile}
+        myFile.cbStruct = Runtime.InteropServices.Marshal.SizeOf(myFile)
+        Dim pFile As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(myFile.cbStruct)
+        Try
+            Runtime.InteropServices.Marshal.StructureToPtr(myFile, pFile, False)
+            ' WTD_UI_NONE = 2, WTD_CHOICE_FILE = 1; 0 is ERROR_SUCCESS.
+            Dim myData As New WINTRUST_DATA With {.dwUIChoice = 2, .dwUnionChoice = 1, .pFile = pFile}
+            myData.cbStruct = Runtime.InteropServices.Marshal.SizeOf(myData)
+            Return WinVerifyTrust(IntPtr.Zero, New Guid("00AAC56B-CD44-11D0-8CC2-00C04FC295EE"), myData) = 0
+        Finally
+            Runtime.InteropServices.Marshal.DestroyStructure(pFile, GetType(WINTRUST_FILE_INFO))
+            Runtime.InteropServices.Marshal.FreeHGlobal(pFile)
+        End Try
+    End Function
 
     Public Sub Wait(ByVal WaitInSeconds As Integer)
         Try
