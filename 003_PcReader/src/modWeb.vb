@@ -120,8 +120,8 @@ Module modWeb
     End Function
 
     ''' <summary>
-    ''' Every element whose exact, case-sensitive text or name matches is clicked, not only the
-    ''' first, and the search also descends into children.
+    ''' Every element whose exact, case-sensitive text or name matches is clicked once, not only the
+    ''' first; Document.All already holds the nested elements.
     ''' </summary>
     Public Function ClickMyLink(MyWebBrowser As WebBrowser, TextOnLink As String) As Boolean
         Dim bRes As Boolean = False
@@ -131,10 +131,6 @@ Module modWeb
                 If element.InnerText = TextOnLink Or element.Name = TextOnLink Then
                     element.InvokeMember("click")
                     bRes = True
-                Else
-                    If FinMySubItemToClick(element, TextOnLink) Then
-
-                    End If
                 End If
             Next
         Catch ex As Exception

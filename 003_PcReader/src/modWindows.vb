@@ -225,6 +225,7 @@ Module modWindows
           ' skips prompts. Only files are removed, the folder tree stays.
           Dim CommandLine As String = "del /F /S /Q """ & sFolder & "\*.*"""
           RunThisCoomandInAnotherThread(CommandLine)
+          DeleteContentOfFolderUsingDOS = True
         End If
       Catch ex As Exception
         WriteToErrorLog(msModuleName, "DeleteContentOfFolderUsingDOS", ex.Message, Erl)
