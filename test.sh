@@ -4,6 +4,6 @@ set -e
 cd "$(dirname "$0")"
 bash stubs/install.sh
 export MONO_IOMAP=all
-# Fresh MSBuild nodes under xvfb-run: a node left by an earlier build has no DISPLAY for the tests.
-export MSBUILDDISABLENODEREUSE=1
-xvfb-run -a dotnet test Suite.slnx
+# -noreset: by default Xvfb resets when its last client closes, and refuses a program that opens the
+# display at that moment; the test projects run side by side, each opening and closing it.
+xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" dotnet test Suite.slnx
