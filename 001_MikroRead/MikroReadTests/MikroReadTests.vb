@@ -1,4 +1,4 @@
-' MikroRead's jobs (M1-M4 of PLAN.md) through its own code, against the router stand-in that
+' MikroRead's jobs through its own code, against the router stand-in that
 ' RouterFixture runs on 127.0.0.1:8728 with the data of stubs/RouterStandIn/Router.txt.
 Public Class RouterFixture
     Implements IDisposable
@@ -54,8 +54,8 @@ Public Class MikroReadTests
     End Sub
 
     <Fact>
-    Public Sub M1_ConnectAndRead_LabelsShowTheRoutersData()
-        Using f As New lblDns
+    Public Sub ConnectAndRead_LabelsShowTheRoutersData()
+        Using f As New frmMicroRead
             Dim sResult As String = ""
             Assert.True(f.ConnectToRouter(f.moConnection, "127.0.0.1", User, Password, sResult))
 
@@ -74,8 +74,8 @@ Public Class MikroReadTests
     End Sub
 
     <Fact>
-    Public Sub M1_ConnectFails_RefusedAndWrongPasswordShowTheirMessages()
-        Using f As New lblDns
+    Public Sub ConnectFails_RefusedAndWrongPasswordShowTheirMessages()
+        Using f As New frmMicroRead
             Dim sResult As String = ""
             ' Nothing listens on 127.0.0.2: the stand-in takes 127.0.0.1 only.
             Assert.False(f.ConnectToRouter(f.moConnection, "127.0.0.2", User, Password, sResult))
@@ -105,7 +105,7 @@ Public Class MikroReadTests
     End Sub
 
     <Fact>
-    Public Sub M2_Auto_SavesTheReadingsToTheIniAndCloses()
+    Public Sub Auto_SavesTheReadingsToTheIniAndCloses()
         Dim sIni As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Settings.ini")
         IO.File.Delete(sIni)
         WriteIni(sIni, "Mikrotik", "IP", "127.0.0.1")
@@ -130,8 +130,8 @@ Public Class MikroReadTests
     End Sub
 
     <Fact>
-    Public Sub M3_ClickingAReading_ShowsItInTheReadOutBox_StopTimerKeepsTheFormOpen()
-        Using f As New lblDns
+    Public Sub ClickingAReading_ShowsItInTheReadOutBox_StopTimerKeepsTheFormOpen()
+        Using f As New frmMicroRead
             For Each oLabel As Windows.Forms.Label In {f.lblAllowRequestDNS, f.lblCloud, f.lblIpServices, f.lblRouterModel}
                 oLabel.Text = "reading of " & oLabel.Name
                 Click(oLabel)
@@ -146,8 +146,8 @@ Public Class MikroReadTests
     End Sub
 
     <Fact>
-    Public Sub M4_ClickingInternalIP_ShowsThisMachinesIPv4Addresses()
-        Using f As New lblDns
+    Public Sub ClickingInternalIP_ShowsThisMachinesIPv4Addresses()
+        Using f As New frmMicroRead
             f.ToolStripStatusLabel3.PerformClick()
             Assert.Matches("^\d+\.\d+\.\d+\.\d+(, \d+\.\d+\.\d+\.\d+)*$", f.lblInternalIP.Text)
         End Using

@@ -1,5 +1,5 @@
 ' Stands in for the tik4net library (not served by the package registry): only the members
-' modMikrotik and lblDns call, speaking the RouterOS API over TCP port 8728.
+' modMikrotik and frmMicroRead call, speaking the RouterOS API over TCP port 8728.
 Public Enum TikConnectionType
     Api_v2
 End Enum

@@ -11,7 +11,7 @@ Namespace My
 
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()>
         Protected Overrides Sub OnCreateMainForm()
-            Me.MainForm = Global.MikroRead.lblDns
+            Me.MainForm = Global.MikroRead.frmMicroRead
         End Sub
     End Class
 End Namespace

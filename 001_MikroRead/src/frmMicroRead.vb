@@ -1,7 +1,7 @@
 Imports tik4net
 
 
-Public Class lblDns
+Public Class frmMicroRead
     Dim msModuleName As String = "frmMicroRead"
     Public moConnection As ITikConnection = ConnectionFactory.CreateConnection(TikConnectionType.Api_v2)
     ''' <summary>
@@ -222,7 +222,7 @@ Public Class lblDns
         txtReadOut.Text = lblIpServices.Text
     End Sub
 
-    Private Sub lblRouterInfo_Click(sender As Object, e As EventArgs) Handles lblRouterModel.Click
+    Private Sub lblRouterModel_Click(sender As Object, e As EventArgs) Handles lblRouterModel.Click
         txtReadOut.Text = lblRouterModel.Text
     End Sub
 
@@ -237,14 +237,13 @@ Public Class lblDns
     Private Sub cmdConnect_Click(sender As Object, e As EventArgs) Handles cmdConnect.Click
         ' A manual connect does not save the readings. Only auto mode writes them to the settings
         ' file.
-        If ConnectAndRead() Then
-        End If
+        ConnectAndRead()
     End Sub
 
     ''' <summary>
     ''' Stopping the timer keeps the form open. It also skips the save at the end of the countdown.
     ''' </summary>
-    Private Sub cmdRead_Click(sender As Object, e As EventArgs) Handles cmdStopTimer.Click
+    Private Sub cmdStopTimer_Click(sender As Object, e As EventArgs) Handles cmdStopTimer.Click
         Timer1.Enabled = False
     End Sub
 
