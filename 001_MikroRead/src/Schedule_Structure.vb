@@ -1,5 +1,3 @@
-Imports MikroRead.modMikrotik
-
 Partial Module modMikrotik
     Public Structure Schedule_Structure
         Dim id As String

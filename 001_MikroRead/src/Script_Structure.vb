@@ -1,5 +1,3 @@
-Imports MikroRead.modMikrotik
-
 Partial Module modMikrotik
     Public Structure Script_Structure
         Dim id As String

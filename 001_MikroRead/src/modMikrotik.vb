@@ -1,4 +1,3 @@
-Imports MikroRead.modMikrotik
 Imports MikroRead.modErrorHandling
 
 Module modMikrotik
@@ -520,11 +519,7 @@ Module modMikrotik
         Try
             Dim sFieldsWanted(0) As String
 
-            If StructureToStringArray(MyStructure, sFieldsWanted) Then
-
-            Else
-
-            End If
+            StructureToStringArray(MyStructure, sFieldsWanted)
 
 
             If MyConnection.IsOpened Then
@@ -923,7 +918,6 @@ Module modMikrotik
     Public Function UpdateIpServiceEntry(ByRef MyConnection As tik4net.ITikConnection, ByRef MyStructure As Ip_Service_Structure, Optional ByRef sReturn As String = "") As Boolean
         Dim bReturn As Boolean = False
         Try
-            Dim iResults As Integer = -1
 
             Dim MyCommand As tik4net.ITikCommand =
             MyConnection.CreateCommandAndParameters("/ip/service/set",
@@ -946,7 +940,6 @@ Module modMikrotik
     Public Function InsertOrUpdateScriptEntry(ByRef MyConnection As tik4net.ITikConnection, ByRef MyStructure As Script_Structure, Optional ByRef sReturn As String = "") As Boolean
         Dim bReturn As Boolean = False
         Try
-            Dim iResults As Integer = -1
             Dim MyCommand As tik4net.ITikCommand
             If MyStructure.id Is Nothing Then
                 MyCommand =
@@ -1016,7 +1009,6 @@ Module modMikrotik
     Public Function SetIdentity(ByRef MyConnection As tik4net.ITikConnection, ByVal sName As String, Optional ByRef sReturn As String = "") As Boolean
         Dim bReturn As Boolean = False
         Try
-            Dim iResults As Integer = -1
 
             Dim MyCommand As tik4net.ITikCommand =
                 MyConnection.CreateCommandAndParameters("/system/identity/set",
@@ -1036,7 +1028,6 @@ Module modMikrotik
     Public Function EnableDisableEntry(ByRef MyConnection As tik4net.ITikConnection, ByVal MyModule As Mikrotik_Module_enum, ByVal sID As String, ByVal bDoEnable As Boolean) As Boolean
         Dim bReturn As Boolean = False
         Try
-            Dim iResults As Integer = -1
 
             Dim MyCommand As tik4net.ITikCommand =
                 MyConnection.CreateCommandAndParameters(ReturnPath(MyModule, False),
@@ -1057,7 +1048,6 @@ Module modMikrotik
     Public Function InsertOrUpdateIpPoolEntry(ByRef MyConnection As tik4net.ITikConnection, ByRef MyStructure As IpPool_Structure, Optional ByRef sReturn As String = "") As Boolean
         Dim bReturn As Boolean = False
         Try
-            Dim iResults As Integer = -1
             Dim MyCommand As tik4net.ITikCommand
             If MyStructure.id Is Nothing Then
                 MyCommand =
@@ -1088,7 +1078,6 @@ Module modMikrotik
     Public Function InsertOrUpdateUserEntry(ByRef MyConnection As tik4net.ITikConnection, ByRef MyStructure As User_Structure, Optional ByRef sReturn As String = "") As Boolean
         Dim bReturn As Boolean = False
         Try
-            Dim iResults As Integer = -1
             Dim MyCommand As tik4net.ITikCommand
             If MyStructure.id Is Nothing Then
                 MyCommand =
@@ -1117,7 +1106,6 @@ Module modMikrotik
     Public Function RemoveUserEntry(ByRef MyConnection As tik4net.ITikConnection, ByVal sID As String, Optional ByRef sReturn As String = "") As Boolean
         Dim bReturn As Boolean = False
         Try
-            Dim iResults As Integer = -1
             Dim MyCommand As tik4net.ITikCommand
             MyCommand =
                 MyConnection.CreateCommandAndParameters("/user/remove",
@@ -1190,15 +1178,10 @@ Module modMikrotik
     Public Function InsertOrUpdateIpFirewallFilterEntry(ByRef MyConnection As tik4net.ITikConnection, ByRef MyStructure As Ip_Firewall_Filter_Sctructure, Optional ByRef sReturn As String = "") As Boolean
         Dim bReturn As Boolean = False
         Try
-            Dim iResults As Integer = -1
 
             Dim MyCommand As tik4net.ITikCommand
             Dim sFieldsWanted(0) As String
-            If StructureToStringArray(MyStructure, sFieldsWanted) Then
-
-            Else
-
-            End If
+            StructureToStringArray(MyStructure, sFieldsWanted)
             If MyStructure.id Is Nothing Then
                 MyCommand = MyConnection.CreateCommandAndParameters("/ip/firewall/filter/add", sFieldsWanted)
             Else
@@ -1222,7 +1205,6 @@ Module modMikrotik
     Public Function InsertOrUpdateIpFirewallFilterEntryOld(ByRef MyConnection As tik4net.ITikConnection, ByRef MyStructure As Ip_Firewall_Filter_Sctructure, Optional ByRef sReturn As String = "") As Boolean
         Dim bReturn As Boolean = False
         Try
-            Dim iResults As Integer = -1
             Dim MyCommand As tik4net.ITikCommand
             If MyStructure.id Is Nothing Then
                 MyCommand =
@@ -1337,7 +1319,6 @@ Module modMikrotik
     Public Function Run_My_Script(ByRef MyConnection As tik4net.ITikConnection, ByVal sScriptID As String) As Boolean
         Dim bReturn As Boolean = False
         Try
-            Dim sMyReturn As String = Nothing
             Dim MyCommand As tik4net.ITikCommand
             MyCommand =
                 MyConnection.CreateCommandAndParameters("/system/script/run",
@@ -1356,7 +1337,6 @@ Module modMikrotik
     Public Function GetIDFromSctructure(ByRef MyConnection As tik4net.ITikConnection, ByVal WhatToRead As Mikrotik_Module_enum, ByRef MyStructure As Object, Optional ByRef sError As String = "") As String
         Dim sReturn As String = ""
         Try
-            Dim iResults As Integer = -1
             Dim MyCommand As tik4net.ITikCommand
             Dim sFieldsWanted(0) As String
             If StructureToStringArray(MyStructure, sFieldsWanted) Then
@@ -1385,15 +1365,10 @@ Module modMikrotik
 
         Dim bReturn As Boolean = False
         Try
-            Dim iResults As Integer = -1
             Dim MyCommand As tik4net.ITikCommand
             Dim sFieldsWanted(0) As String
 
-            If StructureToStringArray(MyStructure, sFieldsWanted) Then
-
-            Else
-
-            End If
+            StructureToStringArray(MyStructure, sFieldsWanted)
 
             If UseIDField Then
                 If MyStructure.id Is Nothing Then
