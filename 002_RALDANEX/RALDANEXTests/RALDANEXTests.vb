@@ -1,4 +1,4 @@
-' RALDANEX's job R1 of PLAN.md: RALDANEX.exe runs under Mono with the browser engine stand-in
+' RALDANEX's log-on and reading: RALDANEX.exe runs under Mono with the browser engine stand-in
 ' (MONO_BROWSER_ENGINE=webkit) against the console stand-ins ConsoleFixture runs on 127.0.0.1, one for
 ' each page flow, with the log-on and readings of stubs/ConsoleStandIn/Console.txt.
 Public Class ConsoleFixture
@@ -101,7 +101,7 @@ Public Class RALDANEXTests
     <InlineData(3)>
     <InlineData(4)>
     <InlineData(5)>
-    Public Sub R1_LogsOnReadsTheHealthPageSavesItAndCloses(iVersion As Integer)
+    Public Sub LogsOnReadsTheHealthPageSavesItAndCloses(iVersion As Integer)
         Dim dStart As DateTime = Now.AddSeconds(-1)
         Assert.True(RunRaldanex(iVersion, moConsole.Data("password")), "RALDANEX did not close by itself")
         For i As Integer = 0 To 8
@@ -114,7 +114,7 @@ Public Class RALDANEXTests
     End Sub
 
     <Fact>
-    Public Sub R1_WrongPassword_LogOnFailsAndTheIniKeepsItsReadings()
+    Public Sub WrongPassword_LogOnFailsAndTheIniKeepsItsReadings()
         For i As Integer = 0 To 8
             WriteIni(msIni, "RALDANEX", "gsRaldanexReading_" & msReadings(i, 0), "earlier " & i)
         Next

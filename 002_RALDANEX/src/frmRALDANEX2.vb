@@ -81,7 +81,7 @@ Public Class frmRALDANEX2
     ''' <summary>
     ''' This runs on every change of the selection, from the list or from code.
     ''' </summary>
-    Private Sub cboTimeOut_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboTimeOut.SelectedIndexChanged
+    Private Sub cboTimeOut_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboTimeOut.SelectedIndexChanged
         ' Indexes follow the combo items, 5 to 300 seconds. No selection (-1) falls to 30.
         Select Case cboTimeOut.SelectedIndex
             Case 0 : miTimeOut = 5
@@ -121,12 +121,12 @@ Public Class frmRALDANEX2
 
             ' The password is kept encrypted in the ini file. Missing keys come back as empty
             ' strings.
-            txtPassword.Text = DecryptString(CStr(ReadIni(gsIniFileName, "RALDANEX", "txtRALDANEXPassword", "")))
-            txtUrl.Text = CStr(ReadIni(gsIniFileName, "RALDANEX", "txtRALDANEXAddress", ""))
-            txtUserName.Text = CStr(ReadIni(gsIniFileName, "RALDANEX", "txtRALDANEXUser", ""))
+            txtPassword.Text = DecryptString(ReadIni(gsIniFileName, "RALDANEX", "txtRALDANEXPassword", ""))
+            txtUrl.Text = ReadIni(gsIniFileName, "RALDANEX", "txtRALDANEXAddress", "")
+            txtUserName.Text = ReadIni(gsIniFileName, "RALDANEX", "txtRALDANEXUser", "")
             ' Must read exactly "raldaNex 2", "raldaNex 3", "raldaNex 4" or "raldaNex 5". Any other text makes
             ' LoginToRALDANEX return False.
-            txtVersion.Text = CStr(ReadIni(gsIniFileName, "RALDANEX", "cboiLoVersion", ""))
+            txtVersion.Text = ReadIni(gsIniFileName, "RALDANEX", "cboiLoVersion", "")
             miTimerSeconds = 5
 
             mbMyFormIsUp = True
@@ -151,10 +151,7 @@ Public Class frmRALDANEX2
 
     Private Sub cmdLogOn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLogOn.Click
         Try
-            If LoginToRALDANEX() Then
-            Else
-
-            End If
+            LoginToRALDANEX()
         Catch ex As Exception
             WriteToErrorLog(msModuleName, "cmdLogOn_Click", ex.Message, Erl)
         End Try
@@ -318,9 +315,7 @@ Public Class frmRALDANEX2
 
     Private Sub cmdNavigate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNavigate.Click
         Try
-            If NavigateToHealthStatus() Then
-
-            End If
+            NavigateToHealthStatus()
         Catch ex As Exception
             WriteToErrorLog(msModuleName, "cmdNavigate_Click", ex.Message, Erl)
         End Try
@@ -359,8 +354,8 @@ Public Class frmRALDANEX2
                         lblGoThere.Text = lblGoThere.Text.Replace("//html", "/html")
                         ' A relative or malformed address throws here, and the Catch below returns
                         ' False.
-                        Dim sNavigateTo As New Uri(CType(lblGoThere.Text, String))
-                        SetStatus("Navigating to " & CStr(sNavigateTo.ToString), Color.Yellow)
+                        Dim sNavigateTo As New Uri(lblGoThere.Text)
+                        SetStatus("Navigating to " & sNavigateTo.ToString, Color.Yellow)
                         WebBrowserRALDANEX.Navigate(sNavigateTo)
                         Wait(2)
                         If WaitForPageToComplete(WebBrowserRALDANEX, "info_system", False, miTimeOut) Then

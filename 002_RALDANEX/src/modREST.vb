@@ -30,7 +30,6 @@ Module modREST
             If dt.Rows.Count > 0 Then
                 Dim sText As String = ""
                 For i As Integer = 0 To dt.Rows.Count - 1
-                    sText = sText
                     For j As Integer = 0 To dt.Columns.Count - 1
                         sText += dt.Rows(i).Item(j).ToString & "^%^%"
                     Next
@@ -235,7 +234,6 @@ Module modREST
                         Next
                     Else
 
-                        Dim dr As DataRow = dt.NewRow
                         dt.Rows.Add(arrColumns)
                     End If
                 Next
@@ -293,11 +291,11 @@ Module modREST
             requestStream.Close()
             Dim responseStream As System.IO.Stream = request.GetResponse().GetResponseStream()
             Dim reader As New System.IO.StreamReader(responseStream)
-            Dim sRetory As String = reader.ReadToEnd()
+            Dim sResult As String = reader.ReadToEnd()
             reader.Close()
             responseStream.Close()
 
-            sRet = sRetory
+            sRet = sResult
         Catch ex As Exception
             WriteToErrorLog(msModuleName, "RESTRequest", ex.Message, Erl())
         End Try
@@ -310,13 +308,12 @@ Module modREST
 
         Try
             If sURL = "" Then sURL = "http://crm.example/rest/info.php?uid=1"
-            Dim url As String = sURL
 
             Using webClient As New Net.WebClient
                 Net.ServicePointManager.Expect100Continue = True
                 Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.SystemDefault
                 Net.ServicePointManager.ServerCertificateValidationCallback = AddressOf ValidateRemoteCertificate
-                Dim json As String = webClient.DownloadString(url)
+                Dim json As String = webClient.DownloadString(sURL)
                 dtRet = ConvertJSONToDataTable(json)
             End Using
         Catch ex As Exception
@@ -339,10 +336,8 @@ Module modREST
 
             For Each keyValue As String In keyValues
                 Try
-                    Dim keyValuePair As Integer = keyValue.IndexOf(":")
-                    Dim sKey As String = keyValue.Substring(0, keyValuePair - 1)
-                    Dim sValue As String = keyValue.Substring(keyValuePair + 1)
-
+                    Dim separatorIndex As Integer = keyValue.IndexOf(":")
+                    Dim sKey As String = keyValue.Substring(0, separatorIndex - 1)
                     If Not columnNames.Contains(sKey) Then columnNames.Add(sKey.Replace("\""", """").Replace("""", ""))
 
                 Catch ex As Exception
@@ -365,9 +360,9 @@ Module modREST
 
             For Each keyValue As String In keyValues
                 Try
-                    Dim keyValuePair As Integer = keyValue.IndexOf(":")
-                    Dim sKey As String = keyValue.Substring(0, keyValuePair - 1).Replace("\""", """").Replace("""", "")
-                    Dim sValue As String = keyValue.Substring(keyValuePair + 1).Replace("\""", """").Replace("""", "").Replace("\/", "/")
+                    Dim separatorIndex As Integer = keyValue.IndexOf(":")
+                    Dim sKey As String = keyValue.Substring(0, separatorIndex - 1).Replace("\""", """").Replace("""", "")
+                    Dim sValue As String = keyValue.Substring(separatorIndex + 1).Replace("\""", """").Replace("""", "").Replace("\/", "/")
 
                     dr(sKey) = sValue
                 Catch ex As Exception
