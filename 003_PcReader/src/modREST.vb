@@ -47,7 +47,6 @@ Module modREST
             If dt.Rows.Count > 0 Then
                 Dim sLine As String = ""
                 For i = 0 To dt.Rows.Count - 1
-                    sLine = sLine
                     For cnt = 0 To dt.Columns.Count - 1
                         sLine = sLine & dt.Rows(i).Item(cnt).ToString & "^%^%"
                     Next
@@ -103,8 +102,8 @@ Module modREST
                 ServicePointManager.SecurityProtocol = goSecurityProtocolType
                 ServicePointManager.ServerCertificateValidationCallback =
                     AddressOf ValidateRemoteCertificate
-                Dim responseBytes As String = client.DownloadString(url)
-                If responseBytes = "2" Then
+                Dim sResponse As String = client.DownloadString(url)
+                If sResponse = "2" Then
                     iCheck = 5
                     bReturn = True
 
@@ -260,8 +259,6 @@ Module modREST
                             dtReturn.Columns.Add(sColumns(cnt))
                         Next
                     Else
-                        Dim newRow As DataRow = dtReturn.NewRow()
-
                         dtReturn.Rows.Add(sColumns)
                     End If
                 Next
@@ -329,15 +326,13 @@ Module modREST
         Dim dtReturn As New DataTable
         Try
             If sURL = "" Then sURL = "http://crm.example/rest/info.php?uid=1"
-            Dim url As String = sURL
-
             Using client As New WebClient
                 ' server certificates are validated by ValidateRemoteCertificate
                 ServicePointManager.Expect100Continue = True
                 ServicePointManager.SecurityProtocol = goSecurityProtocolType
                 ServicePointManager.ServerCertificateValidationCallback =
                     AddressOf ValidateRemoteCertificate
-                Dim sJsonString = client.DownloadString(url)
+                Dim sJsonString = client.DownloadString(sURL)
 
                 dtReturn = ConvertJSONToDataTable(sJsonString)
             End Using
@@ -358,7 +353,6 @@ Module modREST
                 Try
                     Dim separatorIndex As Integer = attribute.IndexOf(":")
                     Dim columnName As String = attribute.Substring(0, separatorIndex - 1)
-                    Dim columnValue As String = attribute.Substring(separatorIndex + 1)
                     If Not columnNames.Contains(columnName) Then
                         columnNames.Add(columnName.Replace("\""", """").Replace("""", ""))
                     End If
