@@ -142,9 +142,7 @@ Module modSugar
                     MyStructure.windows_key = dt.Rows(i)("windows_key").ToString
                     MyStructure.send_to_station = CInt(MakeZeroIfNull(dt.Rows(i)("send_to_station").ToString, ""))
                 Next
-                If ReadAssociatedAccount(MyStructure) Then
-                    ' nothing
-                End If
+                ReadAssociatedAccount(MyStructure)
                 ReadStation = True
             End If
         Catch ex As Exception
@@ -241,11 +239,7 @@ Module modSugar
             End If
             Dim bNewRecord As Boolean = False
             If MyStructure.AssoiciationID Is Nothing Or MyStructure.AssoiciationID = "" Then
-                If GetStationToAccountRelationID(MyStructure.ID, MyStructure.AssoiciationID) Then
-                    'ok
-                Else
-                    'nok
-                End If
+                GetStationToAccountRelationID(MyStructure.ID, MyStructure.AssoiciationID)
                 If MyStructure.AssoiciationID = "" Then
                     MyStructure.AssoiciationID = GenerateSugarID()
                     bNewRecord = True

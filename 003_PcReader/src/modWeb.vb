@@ -60,15 +60,15 @@ Module modWeb
 
     ''' <summary>
     ''' Each pass sleeps one second before checking, so even a control already present takes a
-    ''' second to report. bTemp lives for the whole call, so the override link is clicked at most
-    ''' once per wait.
+    ''' second to report. bOverrideClicked lives for the whole call, so the override link is clicked
+    ''' at most once per wait.
     ''' </summary>
     Public Function WaitToSeeControlOnPage(ByRef MyBrowser As WebBrowser, sNameOfControl As String, Optional iTimeoutInSeconds As Integer = 15, Optional CheckForOverrideLink As Boolean = False) As Boolean
         Dim bRes As Boolean = False
         Try
             Dim dStart As DateTime = Now
             Application.DoEvents()
-            Dim bTemp As Boolean = False
+            Dim bOverrideClicked As Boolean = False
             Do While bRes = False
                 Wait(1)
                 If DateDiff(DateInterval.Second, dStart, Now) > iTimeoutInSeconds Then
@@ -79,7 +79,7 @@ Module modWeb
                     bRes = True
                     Exit Do
                 End If
-                If CheckForOverrideLink Then OverrideLink(MyBrowser, bTemp)
+                If CheckForOverrideLink Then OverrideLink(MyBrowser, bOverrideClicked)
                 Application.DoEvents()
             Loop
         Catch ex As Exception
@@ -148,9 +148,7 @@ Module modWeb
                     element.InvokeMember("click")
                     bRes = True
                 Else
-                    If FinMySubItemToClick(element, TextOnLink) Then
-
-                    End If
+                    FinMySubItemToClick(element, TextOnLink)
                 End If
 
             Next
@@ -174,8 +172,7 @@ Module modWeb
                     element.SetAttribute("Value", sValueToSet)
                     bRes = True
                 Else
-                    If FinMySubItemToSetText(element, NameOfItem, sValueToSet) Then
-                    End If
+                    FinMySubItemToSetText(element, NameOfItem, sValueToSet)
                 End If
             Next
         Catch ex As Exception
@@ -196,8 +193,7 @@ Module modWeb
                     element.SetAttribute("Value", sValueToSet)
                     bRes = True
                 Else
-                    If FinMySubItemToSetTextByID(element, IDOfItem, sValueToSet) Then
-                    End If
+                    FinMySubItemToSetTextByID(element, IDOfItem, sValueToSet)
                 End If
             Next
         Catch ex As Exception
@@ -215,9 +211,7 @@ Module modWeb
                     element.SetAttribute("Value", sValueToSet)
                     bRes = True
                 Else
-                    If FinMySubItemToSetText(element, NameOfItem, sValueToSet) Then
-
-                    End If
+                    FinMySubItemToSetText(element, NameOfItem, sValueToSet)
                 End If
 
             Next
@@ -235,9 +229,7 @@ Module modWeb
                     element.SetAttribute("Value", sValueToSet)
                     bRes = True
                 Else
-                    If FinMySubItemToSetTextByID(element, IDOfItem, sValueToSet) Then
-
-                    End If
+                    FinMySubItemToSetTextByID(element, IDOfItem, sValueToSet)
                 End If
 
             Next
