@@ -30,8 +30,8 @@ Public Class Decode_class
     End Sub
     Private Function DecodeProductKey2() As String
         Dim iLastOne As Integer
-        Dim s1 As String = ""
-        Dim s2 As String = ""
+        Dim sChars As String = ""
+        Dim sKeyOutput As String = ""
         DecodeProductKey2 = ""
 
         Try
@@ -42,10 +42,10 @@ Public Class Decode_class
             mArray(miOffset + 14) = (mArray(miOffset + 14) And &HF7) Or BitShiftLeft(iLastHighBit And 2, 2)
 
             ' Counts down from 24 to 0, giving 25 characters.
-            Dim iResult As Integer = 24
-            s1 = "BCDFGHJKMPQRTVWXY2346789"
-            s2 = ""
-            Do While iResult > -1
+            Dim iCharIndex As Integer = 24
+            sChars = "BCDFGHJKMPQRTVWXY2346789"
+            sKeyOutput = ""
+            Do While iCharIndex > -1
                 Dim intTemp As Integer = 0
                 ' The 15 bytes form one number with byte 14 most significant. Each pass divides it
                 ' by 24 in place, and the remainder picks the next character from the right. This
@@ -56,8 +56,8 @@ Public Class Decode_class
                     mArray(iPos + miOffset) = Int(intTemp / 24)
                     intTemp = intTemp Mod 24
                 Next
-                iResult = iResult - 1
-                s2 = Mid(s1, intTemp + 1, 1) & s2
+                iCharIndex = iCharIndex - 1
+                sKeyOutput = Mid(sChars, intTemp + 1, 1) & sKeyOutput
                 iLastOne = intTemp
             Loop
             'Insert N on the first place in the sequence, because BZCD Algorithm can't deliver result of 0
@@ -65,11 +65,11 @@ Public Class Decode_class
                 ' Drops the first character and puts N after the first iLastOne characters. For
                 ' example, iLastOne = 3 keeps characters 2-4, then N, then the last 21, so the
                 ' length stays 25.
-                s2 = Mid(s2, 2, iLastOne) & "N" & Right(s2, Len(s2) - (iLastOne + 1))
+                sKeyOutput = Mid(sKeyOutput, 2, iLastOne) & "N" & Right(sKeyOutput, Len(sKeyOutput) - (iLastOne + 1))
             End If
             'Insert Dashes
-            s2 = Mid(s2, 1, 5) & "-" & Mid(s2, 6, 5) & "-" & Mid(s2, 11, 5) & "-" & Mid(s2, 16, 5) & "-" & Mid(s2, 21, 5)
-            DecodeProductKey2 = s2
+            sKeyOutput = Mid(sKeyOutput, 1, 5) & "-" & Mid(sKeyOutput, 6, 5) & "-" & Mid(sKeyOutput, 11, 5) & "-" & Mid(sKeyOutput, 16, 5) & "-" & Mid(sKeyOutput, 21, 5)
+            DecodeProductKey2 = sKeyOutput
         Catch ex As Exception
             WriteToErrorLog(msModuleName, "ReadMyVersion", ex.Message, Erl())
         End Try

@@ -39,30 +39,30 @@ Module modValidate
         Try
             Dim lTempUpTime As Long
             lTempUpTime = lSeconds
-            Dim homenumbers As Long
+            Dim lUnits As Long
             If ShowUpTo < 1 Then
-                homenumbers = lTempUpTime \ 604800
-                lTempUpTime = lTempUpTime - (homenumbers * 604800)
-                sResult = sResult & homenumbers & " w, "
+                lUnits = lTempUpTime \ 604800
+                lTempUpTime = lTempUpTime - (lUnits * 604800)
+                sResult = sResult & lUnits & " w, "
             End If
             If ShowUpTo < 2 Then
-                homenumbers = lTempUpTime \ 86400
-                lTempUpTime = lTempUpTime - (homenumbers * 86400)
-                sResult = sResult & homenumbers & " d, "
+                lUnits = lTempUpTime \ 86400
+                lTempUpTime = lTempUpTime - (lUnits * 86400)
+                sResult = sResult & lUnits & " d, "
             End If
             If ShowUpTo < 3 Then
-                homenumbers = lTempUpTime \ 3600
-                lTempUpTime = lTempUpTime - (homenumbers * 3600)
-                sResult = sResult & homenumbers & " h, "
+                lUnits = lTempUpTime \ 3600
+                lTempUpTime = lTempUpTime - (lUnits * 3600)
+                sResult = sResult & lUnits & " h, "
             End If
             ' Minutes are not subtracted from the remainder; the Mod 60 below yields the leftover
             ' seconds instead.
             If ShowUpTo < 4 Then
-                homenumbers = lTempUpTime \ 60
-                sResult = sResult & homenumbers & " m, "
+                lUnits = lTempUpTime \ 60
+                sResult = sResult & lUnits & " m, "
             End If
-            homenumbers = lTempUpTime Mod 60
-            sResult = sResult & homenumbers & " s"
+            lUnits = lTempUpTime Mod 60
+            sResult = sResult & lUnits & " s"
         Catch ex As Exception
             WriteToErrorLog(msModuleName, "UpTimeInText", ex.Message, Erl())
         Finally
