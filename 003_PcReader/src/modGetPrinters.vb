@@ -87,7 +87,6 @@ Public Module modGetPrinters
     Public Function SaveMyPrinter(ByRef MyPrinter As Printer_struc) As Boolean
         SaveMyPrinter = False
         Try
-            Dim bIsInsert As Boolean = True
 5:          Dim tSaveNV As New Specialized.NameValueCollection
 6:          tSaveNV.Add("tblGroups_ID", MyPrinter.tblGroups_ID)
 7:          tSaveNV.Add("SiteName", MyPrinter.SiteName)
@@ -109,7 +108,6 @@ Public Module modGetPrinters
 30:                 SaveMyPrinter = True
                 End If
             Else
-                bIsInsert = False
 41:             SaveMyPrinter = (modValidate.MakeZeroIfNull(modREST.RESTUpdate("`lexmarkbackups`.`tblprinters`", MyPrinter.ID, tSaveNV, "ID"), "") = 1)
             End If
             ' Supplies are saved only after the printer row exists, because each supply row is
@@ -140,18 +138,18 @@ Public Module modGetPrinters
                 End If
                 ' A zero ID means no row exists for this descriptor and printer, so the supply is
                 ' inserted; otherwise that row is updated.
-                Dim lPrinterSerial As Long = MyPrinterSupplyID(MyPrinterSupply, MyPrinter.ID)
+                Dim lSupplyID As Long = MyPrinterSupplyID(MyPrinterSupply, MyPrinter.ID)
                 Dim tSaveNV As New Specialized.NameValueCollection
                 tSaveNV.Add("tblPrinters_ID", MyPrinter.ID)
                 tSaveNV.Add("Descriptor", MyPrinterSupply.Descriptor)
                 tSaveNV.Add("Percentage", MyPrinterSupply.Percentage)
-                If lPrinterSerial = 0 Then
+                If lSupplyID = 0 Then
                     ' MyPrinterSupply is a copy of the structure element, so this ID is not
                     ' written back into MyPrinter.Supplies.
                     MyPrinterSupply.ID = modREST.RESTInsert("`lexmarkbackups`.`tblprintersupplies`", tSaveNV)
                     If MyPrinterSupply.ID > 0 Then SaveMyPrinterSupplies = True
                 Else
-                    SaveMyPrinterSupplies = (modValidate.MakeZeroIfNull(modREST.RESTUpdate("`lexmarkbackups`.`tblprintersupplies`", lPrinterSerial, tSaveNV, "ID"), "") = 1)
+                    SaveMyPrinterSupplies = (modValidate.MakeZeroIfNull(modREST.RESTUpdate("`lexmarkbackups`.`tblprintersupplies`", lSupplyID, tSaveNV, "ID"), "") = 1)
                 End If
             Next
         Catch ex As Exception
@@ -251,7 +249,6 @@ Public Module modGetPrinters
             ' The SQL queries above double the quote instead.
             Dim Search As New System.Management.ManagementObjectSearcher("Select * from Win32_TCPIPPrinterPort Where Name = '" & Replace(Replace(sPort, "\", "\\"), "'", "\'") & "'")
             Dim Collection As System.Management.ManagementObjectCollection = Search.Get()
-            Dim Result As String = ""
             For Each printer As System.Management.ManagementObject In Collection
                 ' If several ports match, the last one wins; with no match the result stays "".
                 IpAddressFromPortName = printer("HostAddress")

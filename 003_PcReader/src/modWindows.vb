@@ -146,7 +146,6 @@ Module modWindows
     End Function
 
     Private Sub GetTheSizeOfMyFolder()
-      Dim nrOfSubDirs As Integer = 0
       Dim myFolder As System.IO.DirectoryInfo
       myFolder = New System.IO.DirectoryInfo(msPath)
       Try
@@ -165,7 +164,6 @@ Module modWindows
             ' its own thread.
             Dim lSubFolderSize As Long = DirectorySize(mySubFolder.FullName, True)
             mSize = lSizeSoFar + lSubFolderSize
-            nrOfSubDirs += 1
           Next mySubFolder
         End If
 
@@ -304,7 +302,6 @@ Module modWindows
 
       Try
         Dim wshShell As Object = CreateObject("WScript.Shell")
-        wshShell = CreateObject("WScript.Shell")
         Dim myPath = wshShell.SpecialFolders("Desktop")
         Dim oShellLink As Object = wshShell.CreateShortcut(myPath & "\" & sNameOfSortcut & ".lnk")
 
