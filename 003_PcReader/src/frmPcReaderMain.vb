@@ -100,13 +100,12 @@ Public Class frmPcReaderMain
 40:         WriteIniValue("ThisComputer", "lblSystemType", mySystemInfo.SystemType)
 
 60:
-            ' Below, myInteger - myInteger - myInteger is the negated uptime, so the bracketed
-            ' date is the boot time. 3600 seconds gives one hour before now.
-            Dim myInteger As Long = SecondsSinceLastBoot()
+            ' The bracketed date is the boot time: 3600 seconds gives one hour before now.
+            Dim mySecondsSinceBoot As Long = SecondsSinceLastBoot()
 
-70:         WriteIniValue("ThisComputer", "lblUpTimeInSeconds", FormatNumber(myInteger, 0, , , vbTrue) & ", ( " & Format(DateAdd(DateInterval.Second, myInteger - myInteger - myInteger, Now), "yyyy-MM-dd HH:mm:ss ddd") & " )")
+70:         WriteIniValue("ThisComputer", "lblUpTimeInSeconds", FormatNumber(mySecondsSinceBoot, 0, , , vbTrue) & ", ( " & Format(DateAdd(DateInterval.Second, -mySecondsSinceBoot, Now), "yyyy-MM-dd HH:mm:ss ddd") & " )")
 
-80:         WriteIniValue("ThisComputer", "lblUpTime", modValidate.SecondsToText(myInteger, modValidate.UpToUnit.Weeks))
+80:         WriteIniValue("ThisComputer", "lblUpTime", modValidate.SecondsToText(mySecondsSinceBoot, modValidate.UpToUnit.Weeks))
 
 90:         WriteIniValue("ThisComputer", "lblWindowsKey", "")
 
@@ -290,9 +289,9 @@ Public Class frmPcReaderMain
             Left = InStr(Left, sHold, "<td") + 1
             Left = InStr(Left, sHold, ">")
             Right = InStr(Left + 1, sHold, "</td>") - 1
-            Dim mySocial As String = sHold.Substring(Left, Right - Left).Trim().Replace(" ", "")
+            Dim myLongitude As String = sHold.Substring(Left, Right - Left).Trim().Replace(" ", "")
 
-            gsLocation = "https://www.google.com/maps/@" & mySocial & ",15z"
+            gsLocation = "https://www.google.com/maps/@" & myLongitude & ",15z"
 
             ExtractFromFirstChoice = True
 
@@ -473,8 +472,7 @@ Public Class frmPcReaderMain
                 ' of exactly that size or smaller is not listed.
                 If myDriveInfo.TotalSize > NumberShouldBe * 1000000 Then
 
-                    Dim myItem As New System.Windows.Forms.ListViewItem
-                    myItem = lstHardDrives.Items.Add(myDriveInfo.Name.ToUpper)
+                    Dim myItem As ListViewItem = lstHardDrives.Items.Add(myDriveInfo.Name.ToUpper)
                     myItem.SubItems.Add(myDriveInfo.VolumeLabel)
                     myItem.SubItems.Add(DriveTypeName(myDriveInfo.DriveType))
                     myItem.SubItems.Add(FormatNumber(myDriveInfo.TotalSize, 0, , , vbTrue))
@@ -487,8 +485,7 @@ Public Class frmPcReaderMain
                 ' Missing or not-ready letters are listed only in manual mode, with zero sizes, so
                 ' any positive minimum colours them pink. In auto mode they are skipped silently.
                 If rbHardDrivesFindManual.Checked Then
-                    Dim myItem As New System.Windows.Forms.ListViewItem
-                    myItem = lstHardDrives.Items.Add(myDriveInfo.Name.ToUpper)
+                    Dim myItem As ListViewItem = lstHardDrives.Items.Add(myDriveInfo.Name.ToUpper)
                     myItem.SubItems.Add("Not Ready")
                     myItem.SubItems.Add("Not Ready")
                     myItem.SubItems.Add(0)
