@@ -1,5 +1,5 @@
 ''' <summary>
-''' P5: Form1's address strip, whose spring text box takes the width the other items leave.
+''' Form1's address strip, whose spring text box takes the width the other items leave.
 ''' </summary>
 <Collection("PcReader folder")>
 Public Class FormTests
