@@ -552,7 +552,7 @@ Module modMikrotik
     Public Function oListToStructure(ByRef MyStructure As Object, ByRef ListRow As tik4net.ITikReSentence) As Boolean
         Dim bReturn As Boolean = False
         Try
-            Select Case MyStructure.GetType().Name.ToString
+            Select Case MyStructure.GetType().Name
                 Case "PPP_Secret_Structure"
                     AddValueIfGood(MyStructure.id, ".id", ListRow)
                     AddValueIfGood(MyStructure.local_address, "local-address", ListRow)
@@ -1470,9 +1470,9 @@ Module modMikrotik
                 If oResponse.Count > 0 Then '****1
                     For Each oRow As tik4net.ITikReSentence In oResponse
                         For Each kvp As KeyValuePair(Of String, String) In oRow.Words
-                            If kvp.Key = "model" Then sModel = kvp.Value.ToString
-                            If kvp.Key = "serial-number" Then sSerial = kvp.Value.ToString
-                            If kvp.Key = "current-firmware" Then sFirmware = kvp.Value.ToString
+                            If kvp.Key = "model" Then sModel = kvp.Value
+                            If kvp.Key = "serial-number" Then sSerial = kvp.Value
+                            If kvp.Key = "current-firmware" Then sFirmware = kvp.Value
 
                         Next
                     Next
@@ -1506,11 +1506,11 @@ Module modMikrotik
                                 End If
                             End If
                             If kvp.Key = "public-address" Then
-                                sReturn &= "Public Address Is: " & kvp.Value.ToString & vbCrLf
-                                ExternalIP = kvp.Value.ToString
+                                sReturn &= "Public Address Is: " & kvp.Value & vbCrLf
+                                ExternalIP = kvp.Value
                             End If
                             If kvp.Key = "dns-name" Then
-                                sReturn &= "DNS Name Is: " & kvp.Value.ToString & vbCrLf
+                                sReturn &= "DNS Name Is: " & kvp.Value & vbCrLf
                             End If
                         Next
                     Next

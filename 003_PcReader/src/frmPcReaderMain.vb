@@ -142,7 +142,7 @@ Public Class frmPcReaderMain
 230:        WriteIniValue("ThisComputer", "lblOfficeVersion", sVersion)
 
 240:
-250:        WriteIniValue("ThisComputer", "lblComputerName", My.Computer.Name.ToString)
+250:        WriteIniValue("ThisComputer", "lblComputerName", My.Computer.Name)
 
 260:        WriteIniValue("ThisComputer", "lblComputerModel", mySystemInfo.Model)
 
