@@ -10,9 +10,7 @@ Module modCrypt
         Dim sReturn As String = ""
         Try
             Dim myCrypt As New Crypt_class(sEncryptionKey)
-            Dim sTemp As String = myCrypt.EncryptData(sStringToEncrypt)
-
-            sReturn = sTemp
+            sReturn = myCrypt.EncryptData(sStringToEncrypt)
         Catch ex As Exception
             WriteToErrorLog(msModuleName, "EncryptString", ex.Message, Erl)
         End Try
@@ -21,13 +19,12 @@ Module modCrypt
     Public Function DecryptString(sStringToDecrypt As String) As String
         Dim sReturn As String = ""
         Try
-            Dim sDecrect As String = sStringToDecrypt
-            Select Case sDecrect
+            Select Case sStringToDecrypt
                 Case ""
-                    sReturn = sDecrect
+                    sReturn = sStringToDecrypt
                 Case Else
                     Dim myCrypt As New Crypt_class(sEncryptionKey)
-                    sReturn = myCrypt.DecryptData(sDecrect)
+                    sReturn = myCrypt.DecryptData(sStringToDecrypt)
             End Select
         Catch ex As Exception
             WriteToErrorLog(msModuleName, "DecryptString", ex.Message, Erl)

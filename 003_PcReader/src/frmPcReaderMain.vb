@@ -220,8 +220,6 @@ Public Class frmPcReaderMain
     End Sub
 
     Public Sub LoadSiteContents2()
-        Dim sResultStringLocally As String = ""
-
         Try
 
             Using myWebClient As New Net.WebClient
